@@ -13,26 +13,6 @@ Module basNetKyoutu7
     ''このマシーンのコンピュータ名を取得
     Public strMyMachineName As String = System.Net.Dns.GetHostName.Replace("-", "")
 
-    ''' <summary>
-    ''' Auto selects the Unicode entry point on Windows NT-based systems.
-    ''' </summary>
-    Public Declare Auto Function GetPrivateProfileString Lib "KERNEL32.DLL" _
-(ByVal lpAppName As String, _
-ByVal lpKeyName As String, _
-ByVal lpDefault As String, _
-ByVal lpReturnedString As System.Text.StringBuilder, _
-ByVal nSize As Integer, _
-ByVal lpFileName As String) As Integer
-    ''' <summary>
-    ''' Declared without Auto, so strings are marshalled as ANSI, unlike GetPrivateProfileString
-    ''' above.
-    ''' </summary>
-    Public Declare Function WritePrivateProfileString Lib "KERNEL32.DLL" _
-Alias "WritePrivateProfileString" _
-   (ByVal lpAppName As String, _
-   ByVal lpKeyName As String, _
-   ByVal lpString As String, _
-   ByVal lpFileName As String) As Integer
 
     ''' <summary>
     ''' エクセルセル-> デフォルト　A1 -> A9

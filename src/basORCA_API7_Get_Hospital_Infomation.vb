@@ -185,7 +185,7 @@ Module basORCA_API7_Get_Hospital_Infomation
             Dim bCert() As Byte
             '公開鍵認証開始
             bCert = basNetKyoutu7.ReadFileAsBytes(strP12FileName)
-            X509Cert2 = New Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
+            X509Cert2 = New System.Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
             httpWebReq.ClientCertificates.Add(X509Cert2)
             httpWebReq.ContentType = strORCA_CONTENT_TYPE
             httpWebReq.ContentLength = postDataBytes.Length
@@ -444,7 +444,7 @@ Module basORCA_API7_Get_Hospital_Infomation
             Dim bCert() As Byte
 
             bCert = basNetKyoutu7.ReadFileAsBytes(strP12FileName)
-            X509Cert2 = New Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
+            X509Cert2 = New System.Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
             httpWebReq.ClientCertificates.Add(X509Cert2)
 
             httpWebReq.ContentType = strORCA_CONTENT_TYPE
@@ -668,7 +668,7 @@ Module basORCA_API7_Get_Hospital_Infomation
             Dim bCert() As Byte
             '公開鍵認証開始
             bCert = basNetKyoutu7.ReadFileAsBytes(strP12FileName)
-            X509Cert2 = New Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
+            X509Cert2 = New System.Security.Cryptography.X509Certificates.X509Certificate2(bCert, strP12Password, System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.MachineKeySet Or System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.PersistKeySet)
             httpWebReq.ClientCertificates.Add(X509Cert2)
             httpWebReq.ContentType = strORCA_CONTENT_TYPE
             httpWebReq.ContentLength = postDataBytes.Length

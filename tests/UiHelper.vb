@@ -1,0 +1,47 @@
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' Runs a test's window work on an STA thread, and answers the modal dialogs that it opens.
+Module UiHelper
+    Public Sub RunSta(ByVal action As Action)
+        Dim failure As Exception = Nothing
+        Dim worker As New Thread(Sub()
+                                     Try
+                                         action()
+                                     Catch ex As Exception
+                                         failure = ex
+                                     End Try
+                                 End Sub)
+        worker.SetApartmentState(ApartmentState.STA)
+        worker.Start()
+        worker.Join()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    ' Calls answer with the first open form of type T once it is shown, from inside its modal loop.
+    Public Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   Dim objForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                                   If objForm IsNot Nothing AndAlso objForm.Visible Then
+                                       timer.Stop()
+                                       timer.Dispose()
+                                       answer(objForm)
+                                   End If
+                               End Sub
+        timer.Start()
+    End Sub
+
+    Public Function IniPath() As String
+        Return Get_AppPath2() & "\" & Get_AppExeName2() & ".ini"
+    End Function
+
+    ' Points the work table at a new SQLite file made from the schema that ships with the program.
+    Public Sub UseNewSqliteTable()
+        Dim strDb As String = Path.Combine(Path.GetTempPath(), "shinryo_" & Guid.NewGuid().ToString("N") & ".db")
+        WritePrivateProfileString("DB", "Provider", "Mono.Data.Sqlite", IniPath())
+        WritePrivateProfileString("DB", "ConnectionString", "Data Source=" & strDb, IniPath())
+        Assert.Equal(0, Execute_Query_OleDB(File.ReadAllText(Path.Combine(Get_AppPath2(), "診療行為.sql")), 0))
+    End Sub
+End Module
