@@ -560,6 +560,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -637,6 +638,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)

@@ -183,6 +183,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
 
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)
@@ -408,6 +409,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
 
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)

@@ -36,6 +36,11 @@ Public Class frmMain
         txtKikanEnd.Text = Date.DaysInMonth(Date.Today.Year, Date.Today.Month).ToString
     End Sub
 
+    Private Sub cmdByoto_Click(sender As Object, e As EventArgs) Handles cmdByoto.Click
+        Dim strResult As String = ORCA_API_Get_Byoto_Select(strORCA_HOST, Date.Today.ToString("yyyy-MM-dd"))
+        frmOption.ShowDialog()
+    End Sub
+
     Private Sub cmdORCA_Click(sender As Object, e As EventArgs) Handles cmdORCA.Click
         frmOption_ORCA_API.ShowDialog()
     End Sub

@@ -45,3 +45,35 @@ Module UiHelper
         Assert.Equal(0, Execute_Query_OleDB(File.ReadAllText(Path.Combine(Get_AppPath2(), "診療行為.sql")), 0))
     End Sub
 End Module
+
+' The ORCA stand-in, started on a free loopback port with the sample data, and the program's
+' settings pointed at it.
+Public Class OrcaStandIn
+    Implements IDisposable
+
+    Public Const User As String = "ormaster"
+    Public Const Password As String = "ormaster-pw"
+    Private ReadOnly objProcess As Process
+
+    Public Sub New()
+        Dim objPort As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        objPort.Start()
+        Dim intPort As Integer = CType(objPort.LocalEndpoint, Net.IPEndPoint).Port
+        objPort.Stop()
+        Dim strBin As String = Path.GetDirectoryName(GetType(OrcaStandIn).Assembly.Location)
+        objProcess = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} {2} {3} ""{4}""",
+            Path.Combine(strBin, "OrcaServer.exe"), intPort, User, Password, Path.Combine(strBin, "sample.xml"))) With {
+            .UseShellExecute = False, .RedirectStandardOutput = True})
+        objProcess.StandardOutput.ReadLine()
+        strORCA_HOST = "127.0.0.1" : strORCA_PORT = intPort.ToString
+        strORCA_USER = User : strORCA_PASSWD = Password
+        intWebORCA = 0
+        Put_Sys_ORCAAPI()
+        Put_Sys_ORCAAPI_Cloud()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not objProcess.HasExited Then objProcess.Kill()
+        objProcess.WaitForExit()
+    End Sub
+End Class
