@@ -36,6 +36,67 @@ Public Class frmMain
         txtKikanEnd.Text = Date.DaysInMonth(Date.Today.Year, Date.Today.Month).ToString
     End Sub
 
+    Private Sub cmdSyukei_Click(sender As Object, e As EventArgs) Handles cmdSyukei.Click
+        Dim ret As Integer
+        Dim strResult As String
+        Dim strMonth As String = txtMonth.Text
+
+        ret = Check_KikanDay(txtKikanStart.Text, txtKikanEnd.Text)
+        If ret <> 0 Then
+            Select Case ret
+                Case 1
+                    strErrorMessage = "期間の開始日と終了日を入力してください。"
+                Case 2
+                    strErrorMessage = "期間の開始日と終了日は数字で入力してください。"
+                Case 3
+                    strErrorMessage = "期間の開始日が終了日より後になっています。"
+                Case Else
+                    strErrorMessage = "期間の開始日と終了日は整数で入力してください。"
+            End Select
+            MessageBox.Show(strErrorMessage, "期間の指定", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
+        intKikanStart = Integer.Parse(txtKikanStart.Text)
+        intKikanEnd = Integer.Parse(txtKikanEnd.Text)
+
+        Try
+            Cursor.Current = Cursors.WaitCursor
+            '作業テーブルを空にする
+            ret = Execute_Query_OleDB("DELETE FROM 診療行為", 0)
+            intDBSaveCount = 0
+
+            '対象月の入院患者
+            Dim dtFirst As Date = Date.ParseExact(strMonth & "-01", "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
+            strResult = ORCA_API_Get_Nyuin_Patient_Select3(strORCA_HOST, strNyuuin_Get_Base3.Replace("WAKO_START_DATE", dtFirst.ToString("yyyy-MM-dd")).Replace("WAKO_END_DATE", dtFirst.AddMonths(1).AddDays(-1).ToString("yyyy-MM-dd")))
+            If strResult.StartsWith("OK") = False Then
+                Cursor.Current = Cursors.Default
+                MessageBox.Show("入院患者を取得できませんでした。" & vbCrLf & strResult, "集計", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                Exit Sub
+            End If
+
+            '指定病棟の患者の診療行為を作業テーブルへ
+            Dim blnAllByoto As Boolean = (strByotoCode(1) & strByotoCode(2) & strByotoCode(3) & strByotoCode(4)).Length = 0
+            For i As Integer = 1 To intNyuin_PTCount
+                If blnAllByoto OrElse Array.IndexOf(strByotoCode, strNyuin_PtByoto(i), 1) > 0 Then
+                    strResult = ORCA_API_Get_Shinryo_Data_Select(strORCA_HOST, strNyuin_Ptnum(i), strMonth, strNyuin_PtKaCode(i), strNyuin_PtHokenCombi(i), "03", "入院")
+                    If strResult.StartsWith("OK") Then
+                        ret = Set_ORCA_Shinryo_Data(strResult)
+                        ret = Put_Shinryo_Data(strMonth, i, cmbKubun1.Text, cmbKubun2.Text, cmbKubun3.Text, cmbKubun4.Text, cmbKubun5.Text, cmbKubun6.Text, cmbKubun7.Text)
+                    End If
+                End If
+            Next
+
+            '診療行為別の合計
+            dgvShinryo.DataSource = Get_DataTable_OleDB("SELECT 診療区分, 診療コード, 診療行為名, 単位, SUM(数量) AS 数量合計, SUM(回数) AS 回数合計 FROM 診療行為 " &
+                                                        "GROUP BY 診療区分, 診療コード, 診療行為名, 単位 ORDER BY 診療区分, 診療コード")
+            lblCount.Text = "入院患者 " & intNyuin_PTCount.ToString & " 名　保存 " & intDBSaveCount.ToString & " 件"
+        Catch ex As Exception
+            ret = Write_LogData("エラー発生：集計:", ex.Message)
+            MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End Try
+        Cursor.Current = Cursors.Default
+    End Sub
+
     Private Sub cmdByoto_Click(sender As Object, e As EventArgs) Handles cmdByoto.Click
         Dim strResult As String = ORCA_API_Get_Byoto_Select(strORCA_HOST, Date.Today.ToString("yyyy-MM-dd"))
         frmOption.ShowDialog()

@@ -19,12 +19,13 @@ Module UiHelper
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ' Calls answer with the first open form of type T once it is shown, from inside its modal loop.
+    ' Calls answer with the first open form of type T other than the main window once it is
+    ' shown, from inside its modal loop.
     Public Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   Dim objForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault()
-                                   If objForm IsNot Nothing AndAlso objForm.Visible Then
+                                   Dim objForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso Not TypeOf f Is frmMain)
+                                   If objForm IsNot Nothing Then
                                        timer.Stop()
                                        timer.Dispose()
                                        answer(objForm)
