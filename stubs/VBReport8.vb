@@ -117,7 +117,12 @@ Namespace AdvanceSoftware.VBReport8
 
         Public WriteOnly Property Value As Object
             Set(value As Object)
-                objCell.Value = value
+                ' Text stays text, as it was handed in.
+                If TypeOf value Is String Then
+                    objCell.SetValue(CStr(value))
+                Else
+                    objCell.Value = value
+                End If
             End Set
         End Property
     End Class
