@@ -119,7 +119,9 @@ Public Class frmMain
 
     Private Sub cmdByoto_Click(sender As Object, e As EventArgs) Handles cmdByoto.Click
         Dim strResult As String = ORCA_API_Get_Byoto_Select(strORCA_HOST, Date.Today.ToString("yyyy-MM-dd"))
-        frmOption.ShowDialog()
+        Dim objWork As New frmOption
+        objWork.ShowDialog()
+        objWork.Dispose()
     End Sub
 
     Private Sub cmdORCA_Click(sender As Object, e As EventArgs) Handles cmdORCA.Click

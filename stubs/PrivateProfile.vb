@@ -45,7 +45,7 @@ Public Module PrivateProfile
                 End While
                 lines.Insert(intEnd, lpKeyName & "=" & lpString)
             End If
-            File.WriteAllLines(lpFileName, lines, Encoding.UTF8)
+            File.WriteAllLines(lpFileName, lines, New UTF8Encoding(False))
             Return 1
         Catch ex As Exception
             Return 0

@@ -5,13 +5,16 @@ Public Class OrcaTests
         Return If(File.Exists(strFile), File.ReadAllText(strFile, Text.Encoding.Default), "")
     End Function
 
-    ' Opens 病棟指定 from the main window and hands the ward dialog to answer.
-    Private Shared Sub OpenWardDialog(ByVal answer As Action(Of frmOption))
+    ' Opens 病棟指定 from one run of the main window once for each answer, and hands the ward
+    ' dialog to it.
+    Private Shared Sub OpenWardDialog(ByVal ParamArray answers As Action(Of frmOption)())
         RunSta(Sub()
                    Dim objMain As frmMain = Global.ORCA_Shinryokoi.My.MyProject.Forms.frmMain
                    objMain.Show()
-                   WhenShown(Of frmOption)(answer)
-                   objMain.cmdByoto.PerformClick()
+                   For Each answer As Action(Of frmOption) In answers
+                       WhenShown(Of frmOption)(answer)
+                       objMain.cmdByoto.PerformClick()
+                   Next
                    objMain.Close()
                End Sub)
     End Sub
@@ -23,8 +26,13 @@ Public Class OrcaTests
                 strByotoCode(i) = "" : strByotoName(i) = ""
             Next
             Put_Sys()
+            ' Opened a second time in the same run, the dialog still lists each ward once.
             OpenWardDialog(Sub(f)
                                Assert.Equal({"01-東", "02-西", "03-療養"}, f.cmbByoto1.Items.Cast(Of String)())
+                               f.cmdCancel.PerformClick()
+                           End Sub,
+                           Sub(f)
+                               Assert.Equal({"01-東", "02-西", "03-療養"}, f.cmbByoto4.Items.Cast(Of String)())
                                f.cmbByoto1.Text = "01-東"
                                f.cmbByoto2.Text = "03-療養"
                                f.cmdSave.PerformClick()
