@@ -61,7 +61,7 @@ Module basExcelPrint_VBReport7
             Dim strWPaste As String = objDO.GetText(TextDataFormat.CommaSeparatedValue)
             objDGV.RowHeadersVisible = True
             strWOneLine = strWPaste.Split(New String() {strWT}, StringSplitOptions.None)
-            strWCSVHead = strWOneLine(0).Split(strWToken, StringSplitOptions.None)
+            strWCSVHead = Split_CSVLine(strWOneLine(0))
 
             '***************************************************
 
@@ -76,14 +76,18 @@ Module basExcelPrint_VBReport7
 
 
             For Each strLine In strWOneLine
-                strWCSV = strLine.Split(strWToken, StringSplitOptions.None)
+                strWCSV = Split_CSVLine(strLine)
 
                 intWLineP = intWLineP + 1
 
+                '改ページ：見出しを書き、この行は２行目へ
                 If intWLineP > intWLineCount Then
                     objRP.Page.End()
                     objRP.Page.Start(strWSName, "1")
-                    intWLineP = 1
+                    For strWCol = 1 To intWColCount
+                        objRP.Pos(strWCol - 1, 0).Value = strWCSVHead(strWCol - 1)
+                    Next
+                    intWLineP = 2
                 End If
                 If intWLineP = 1 Then
                     For strWCol = 1 To intWColCount
@@ -190,7 +194,7 @@ Module basExcelPrint_VBReport7
                     GoTo Con
                 End If
 
-                strWCSV = strLine.Split(strWToken, StringSplitOptions.None)
+                strWCSV = Split_CSVLine(strLine)
 
                 intWLineP = intWLineP + 1
 
@@ -335,7 +339,7 @@ Con:
                     GoTo Con
                 End If
 
-                strWCSV = strLine.Split(strWToken, StringSplitOptions.None)
+                strWCSV = Split_CSVLine(strLine)
                 intWLineP = intWLineP + 1
 
                 If intWLineP > intWLineCount Then
@@ -381,6 +385,16 @@ Con:
 
         Return intWLastRT
 
+    End Function
+
+    '//CSVの１行を項目に分ける（""で囲まれた項目の , と "" はそのまま値に戻す）
+    Private Function Split_CSVLine(ByVal strWLine As String) As String()
+        Using objParser As New FileIO.TextFieldParser(New IO.StringReader(strWLine))
+            objParser.SetDelimiters(",")
+            objParser.HasFieldsEnclosedInQuotes = True
+            objParser.TrimWhiteSpace = False
+            Return If(objParser.ReadFields(), New String() {""})
+        End Using
     End Function
 
 End Module

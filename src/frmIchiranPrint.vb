@@ -13,7 +13,6 @@ Public Class frmIchiranPrint
         Me.Icon = frmMain.Icon
         Try
             Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
-            ' Errors are swallowed, so a failed export leaves the viewer empty.
             Me.ViewerControl1.Clear()
             'EXCEL出力
             ret = DGV2EXCEL_with_Title(CellReport1, objDataGridView, strTemplate_PathName, "診療行為別集計",
@@ -24,7 +23,7 @@ Public Class frmIchiranPrint
             ViewerControl1.Document = CellReport1.GetDocument("診療行為別集計")
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "エラー発生:印刷プレビュー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
         ' This is outside the Try, so the cursor is restored even when the export fails.
         Cursor.Current = System.Windows.Forms.Cursors.Default

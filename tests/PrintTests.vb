@@ -54,4 +54,32 @@ Public Class PrintTests
         End Using
         Assert.Contains("薬40", strViewer)
     End Sub
+
+    <Fact>
+    Public Sub PageBreakKeepsTheRowThatStartsTheNextPage()
+        Dim strBook As String = Path.Combine(Path.GetTempPath(), "改ページ.xlsx")
+        RunSta(Sub()
+                   Dim objMain As frmMain = Global.ORCA_Shinryokoi.My.MyProject.Forms.frmMain
+                   objMain.Show()
+                   Dim objTable As New DataTable
+                   objTable.Columns.Add("診療コード")
+                   objTable.Columns.Add("診療行為名")
+                   For i As Integer = 1 To 5
+                       objTable.Rows.Add("C" & i, "薬" & i)
+                   Next
+                   objMain.dgvShinryo.DataSource = objTable
+                   ' A page holds the header and three rows.
+                   Assert.Equal(0, DGV2EXCEL(New AdvanceSoftware.VBReport8.CellReport, objMain.dgvShinryo, Get_AppPath2() & "\診療行為別集計.xlsx",
+                                             "診療行為別集計", 4, New AdvanceSoftware.VBReport8.ViewerControl, "改ページ"))
+                   objMain.Close()
+               End Sub)
+        Using objBook As New XLWorkbook(strBook)
+            Assert.Equal(2, objBook.Worksheets.Count)
+            Assert.Contains("診療コード", objBook.Worksheet(2).Row(1).CellsUsed().Select(Function(c) c.GetString()))
+            Dim strCells As List(Of String) = objBook.Worksheets.SelectMany(Function(s) s.CellsUsed()).Select(Function(c) c.GetString()).ToList()
+            For i As Integer = 1 To 5
+                Assert.Contains("C" & i, strCells)
+            Next
+        End Using
+    End Sub
 End Class
