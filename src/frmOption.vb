@@ -18,8 +18,8 @@ Public Class frmOption
             Next
             If cmbByoto1.Text.Length > 0 Then
                 ' Items have the form code-name, e.g. "A01-East" gives code "A01" and name "East".
-                ' Text without "-" throws here, and the empty Catch leaves the form open without
-                ' calling Put_Sys.
+                ' Text without "-" throws here; the Catch reads the saved wards back, says so and
+                ' leaves the form open without calling Put_Sys.
                 wstr = cmbByoto1.Text.Split("-")
                 strByotoCode(1) = wstr(0)
                 strByotoName(1) = wstr(1)
@@ -45,7 +45,8 @@ Public Class frmOption
             ans = Put_Sys()
             Me.Close()
         Catch ex As Exception
-
+            ans = Get_Sys()
+            MessageBox.Show("病棟は一覧から「コード-名称」の形で選んでください。", "病棟指定", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
     End Sub
 

@@ -24,10 +24,11 @@ Public Class frmOption_ORCA_API
     Private Sub cmdSave_Click(sender As Object, e As EventArgs) Handles cmdSave.Click
 
         Dim ret As Integer
+        Dim intInterval As Integer
 
-        ' A non-numeric interval exits without saving anything or showing a message, and the
-        ' dialog stays open.
-        If IsNumeric(txtInterval.Text) = False Then
+        ' An interval that is not a whole number exits without saving anything or showing a
+        ' message, and the dialog stays open.
+        If Integer.TryParse(txtInterval.Text, intInterval) = False Then
             Exit Sub
         End If
 
@@ -35,7 +36,7 @@ Public Class frmOption_ORCA_API
         strORCA_PORT = txtPortNumber.Text
         strORCA_USER = txtUserName.Text
         strORCA_PASSWD = txtPassword.Text
-        intORCA_API_Interval = Integer.Parse(txtInterval.Text)
+        intORCA_API_Interval = intInterval
 
         'システムテーブル書き込み（ORCA_API）
         ret = Put_Sys_ORCAAPI()

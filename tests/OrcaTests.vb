@@ -37,12 +37,22 @@ Public Class OrcaTests
                                f.cmbByoto2.Text = "03-療養"
                                f.cmdSave.PerformClick()
                            End Sub)
-            ' After a restart the dialog shows the same two wards.
+            ' After a restart the dialog shows the same two wards; a ward typed without its name is
+            ' refused with a message, and the saved wards stay.
             strByotoCode(1) = ""
             OpenWardDialog(Sub(f)
                                Assert.Equal("01-東", f.cmbByoto1.Text)
                                Assert.Equal("03-療養", f.cmbByoto2.Text)
                                Assert.Equal("", f.cmbByoto3.Text)
+                               Dim strCaption As String = ""
+                               WhenShown(Of Form)(Sub(m)
+                                                      strCaption = m.Text
+                                                      m.Close()
+                                                  End Sub)
+                               f.cmbByoto1.Text = "01"
+                               f.cmdSave.PerformClick()
+                               Assert.Equal("病棟指定", strCaption)
+                               Assert.True(f.Visible)
                                f.cmdCancel.PerformClick()
                            End Sub)
             Assert.Equal({"01", "03", "", ""}, strByotoCode.Skip(1))

@@ -10,12 +10,13 @@ Public Class SettingsTests
                    Assert.Equal(14, objMain.cmbKubun1.Items.Count)
                    Assert.Equal("localhost", strORCA_HOST)
 
-                   ' A non-numeric interval saves nothing and leaves the dialog open.
+                   ' An interval that is not a whole number saves nothing and leaves the dialog open.
                    WhenShown(Of frmOption_ORCA_API)(Sub(f)
                                                          f.txtHostName.Text = "127.0.0.1"
-                                                         f.txtInterval.Text = "x"
+                                                         f.txtInterval.Text = "1.5"
                                                          f.cmdSave.PerformClick()
                                                          Assert.True(f.Visible)
+                                                         Assert.Equal("localhost", strORCA_HOST)
                                                          f.txtPortNumber.Text = "8123"
                                                          f.txtUserName.Text = "ormaster"
                                                          f.txtPassword.Text = "secret"

@@ -19,12 +19,12 @@ Module UiHelper
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ' Calls answer with the first open form of type T other than the main window once it is
+    ' Calls answer with the last open form of type T other than the main window once it is
     ' shown, from inside its modal loop.
     Public Sub WhenShown(Of T As Form)(ByVal answer As Action(Of T))
         Dim timer As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
-                                   Dim objForm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso Not TypeOf f Is frmMain)
+                                   Dim objForm As T = Application.OpenForms.OfType(Of T)().LastOrDefault(Function(f) f.Visible AndAlso Not TypeOf f Is frmMain)
                                    If objForm IsNot Nothing Then
                                        timer.Stop()
                                        timer.Dispose()
