@@ -30,6 +30,7 @@ Module basAutoUpdate7
                 Auto_Update7 = 0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Auto_Update7 = 1
         End Try
     End Function
@@ -56,6 +57,7 @@ Module basAutoUpdate7
                 Auto_Update7_Local = 0
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Auto_Update7_Local = 1
         End Try
     End Function
@@ -79,19 +81,19 @@ Module basAutoUpdate7
             webClient.Dispose()
             '
             intStart = strHP.IndexOf("Ver-", 0)
-            If intStart <> 0 Then
+            If intStart >= 0 Then
                 intEnd = strHP.IndexOf(" は", intStart)
                 strVer = strHP.Substring(intStart, intEnd - intStart)
             End If
             '
-            If strVer <> strCurrent Then
+            If strVer.Length > 0 AndAlso strVer <> strCurrent Then
                 blnVerUP = True
                 strUpdate_Version = strVer
             Else
                 blnVerUP = False
             End If
         Catch ex As Exception
-            blnVerUP = False
+            Throw
         Finally
             Check_Update = blnVerUP
         End Try
@@ -115,12 +117,12 @@ Module basAutoUpdate7
             objFile_Reader.Close()
             '
             intStart = strHP.IndexOf("Ver-", 0)
-            If intStart <> 0 Then
+            If intStart >= 0 Then
                 intEnd = strHP.IndexOf(" は", intStart)
                 strVer = strHP.Substring(intStart, intEnd - intStart)
             End If
             '
-            If strVer <> strCurrent Then
+            If strVer.Length > 0 AndAlso strVer <> strCurrent Then
                 blnVerUP = True
                 strUpdate_Version = strVer
             Else
@@ -128,7 +130,7 @@ Module basAutoUpdate7
             End If
             '
         Catch ex As Exception
-            blnVerUP = False
+            Throw
         Finally
             Check_Update_Local = blnVerUP
         End Try
@@ -219,7 +221,7 @@ Module basAutoUpdate7
             If File_Found(strPATH & strPDF & ".old2") Then
                 File.Delete(strPATH & strPDF & ".old2")
             End If
-            File.Move(strPATH & strPDF, strPATH & strPDF & ".old2")
+            If File_Found(strPATH & strPDF) Then File.Move(strPATH & strPDF, strPATH & strPDF & ".old2")
             '
             strWork = DownLoadFile_VBOnly(strURL, strPATH & strPDF)
             If strWork.Length = 0 Then
@@ -253,7 +255,7 @@ Module basAutoUpdate7
             If File_Found(strPATH & strPDF & ".old2") Then
                 File.Delete(strPATH & strPDF & ".old2")
             End If
-            File.Move(strPATH & strPDF, strPATH & strPDF & ".old2")         '現行バージョン名を、.oldにファイル名変更
+            If File_Found(strPATH & strPDF) Then File.Move(strPATH & strPDF, strPATH & strPDF & ".old2")         '現行バージョン名を、.oldにファイル名変更
             '
             Try
                 File.Copy(strFilename, strPATH & strPDF)

@@ -36,7 +36,7 @@ Module basDataGridView2CSVFile7
                 .Visible = True
             End With
             '
-            Dim Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
+            Using Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
             Firstreader.TextFieldType = FileIO.FieldType.Delimited
             Firstreader.SetDelimiters(",")
             '
@@ -60,11 +60,11 @@ Module basDataGridView2CSVFile7
                 .Visible = True
                 intRet = cnt
             End With
-            Firstreader.Close()
+            End Using
             '
         Catch ex As Exception
             objDGV.Visible = True
-            intRet = 0
+            intRet = -1
         Finally
             CSV2DGV = intRet
         End Try
@@ -100,7 +100,7 @@ Module basDataGridView2CSVFile7
         Try
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
             '
-            Dim Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
+            Using Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
             Firstreader.TextFieldType = FileIO.FieldType.Delimited
             Firstreader.SetDelimiters(",")
             '
@@ -114,7 +114,7 @@ Module basDataGridView2CSVFile7
                     Dim currentRow As String() = Firstreader.ReadFields()
                     If intHead <> 0 Then            'ヘッダ読込済み
                         WorkColumnCount = currentRow.Length - 1
-                        If currentRow(0).Trim.Length > 0 AndAlso currentRow(1).Trim.Length > 0 Then
+                        If currentRow.Length > 1 AndAlso currentRow(0).Trim.Length > 0 AndAlso currentRow(1).Trim.Length > 0 Then
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
@@ -130,9 +130,11 @@ Module basDataGridView2CSVFile7
                 .Visible = True
                 intRet = cnt
             End With
+            End Using
             '
         Catch ex As Exception
-            intRet = 0
+            objDGV.Visible = True
+            intRet = -1
         Finally
             CSV2DGV2 = intRet
         End Try
@@ -185,7 +187,7 @@ Module basDataGridView2CSVFile7
             objDGV.Rows.Clear()
             objDGV.Columns.Clear()              'カラムヘッダーのクリア
             '
-            Dim Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
+            Using Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
             Firstreader.TextFieldType = FileIO.FieldType.Delimited
             Firstreader.SetDelimiters(",")
             '
@@ -199,7 +201,7 @@ Module basDataGridView2CSVFile7
                     Dim currentRow As String() = Firstreader.ReadFields()
                     WorkColumnCount = currentRow.Length - 1
                     If intHead <> 0 Then            'ヘッダ読込済み
-                        If currentRow(0).Trim.Length > 0 AndAlso currentRow(1).Trim.Length > 0 Then
+                        If currentRow.Length > 1 AndAlso currentRow(0).Trim.Length > 0 AndAlso currentRow(1).Trim.Length > 0 Then
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
@@ -242,9 +244,10 @@ Module basDataGridView2CSVFile7
                 .Visible = True
                 intRet = cnt
             End With
+            End Using
             '
         Catch ex As Exception
-            intRet = 0
+            intRet = -1
             objDGV.Visible = True
         Finally
             CSV2DGV3 = intRet
@@ -298,7 +301,7 @@ Module basDataGridView2CSVFile7
             objDGV.Rows.Clear()
             objDGV.Columns.Clear()              'カラムヘッダーのクリア
             '
-            Dim Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
+            Using Firstreader As New Microsoft.VisualBasic.FileIO.TextFieldParser(strWFile, System.Text.Encoding.GetEncoding("Shift_JIS"))
             Firstreader.TextFieldType = FileIO.FieldType.Delimited
             Firstreader.SetDelimiters(",")
             '
@@ -355,9 +358,10 @@ Module basDataGridView2CSVFile7
                 .Visible = True
                 intRet = cnt
             End With
+            End Using
             '
         Catch ex As Exception
-            intRet = 0
+            intRet = -1
             objDGV.Visible = True
         Finally
             CSV2DGV4 = intRet
@@ -384,9 +388,9 @@ Module basDataGridView2CSVFile7
             dgv.SelectAll()                             '全行選択 
             Dim data As DataObject = dgv.GetClipboardContent()
             Dim result As String = data.GetText(TextDataFormat.CommaSeparatedValue)
-            Dim sw As New System.IO.StreamWriter(strWFile, False, System.Text.Encoding.Default)
-            sw.Write(result)
-            sw.Close()
+            Using sw As New System.IO.StreamWriter(strWFile, False, System.Text.Encoding.Default)
+                sw.Write(result)
+            End Using
             intRet = 0
         Catch ex As Exception
             Windows.Forms.Cursor.Current = Cursors.Default
@@ -421,14 +425,14 @@ Module basDataGridView2CSVFile7
                 .Columns.Add("column" + intCount.ToString, "column" + intCount.ToString)  '第一引数:列名,第二引数:ヘッダー名
                 ' カラムヘッダーの設定
                 If blnHead = False Then         'ヘッダー無し
-                    .Columns.Item(intCount).HeaderText = intCount.ToString
+                    .Columns.Item(intCount - 1).HeaderText = intCount.ToString
                 Else                            'ヘッダー有り
-                    .Columns.Item(intCount).HeaderText = strWData(intCount - 1)
+                    .Columns.Item(intCount - 1).HeaderText = strWData(intCount - 1)
                 End If
                 ' カラムの幅を設定する
-                .Columns.Item(intCount).Width = AverageWidth
+                .Columns.Item(intCount - 1).Width = AverageWidth
                 ' データを配置する位置を設定する
-                .Columns.Item(intCount).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
+                .Columns.Item(intCount - 1).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleLeft
             Next
         End With
         System.Windows.Forms.Cursor.Current = Cursors.Default

@@ -1333,7 +1333,7 @@ Module basNetKyoutu7
             strWWork = strWDate
             ' With flag 1, a "令和YY/MM/DD" value is turned into a western date before checking:
             ' "令和06/04/01" becomes "2024/04/01". Other text goes to IsDate unchanged. Any
-            ' exception makes the result True.
+            ' exception makes the result False.
             If strWDate.Substring(0, 2) = "令和" Then
                 If intWFlag = 1 Then
                     strWDate2 = strWDate.Substring(5, 5)
@@ -1346,7 +1346,7 @@ Module basNetKyoutu7
             End If
             bolWRet = IsDate(strWWork)
         Catch ex As Exception
-            bolWRet = True
+            bolWRet = False
         End Try
         Return bolWRet
     End Function
@@ -1452,7 +1452,7 @@ Module basNetKyoutu7
     Function Log_Delete(intHoldMonth As Integer) As Integer
         Dim stWLog_Forder As String = Get_AppPath2() & "\log"
         Dim stMonth4 As String = ""
-        Dim enumDirectories As IEnumerable(Of String) = Directory.EnumerateDirectories(stWLog_Forder, "*", SearchOption.AllDirectories)
+        Dim enumDirectories As IEnumerable(Of String)
         Dim stHoldForder As String = Add_Month2(Date.Today.ToString, intHoldMonth * -1, "yyyyMM")
         ' In the boundary month, day files are deleted up to two days before today's day number.
         ' Example: today 2024/06/15 with intHoldMonth 3 gives stHoldForder "202403" and 13, so
@@ -1468,6 +1468,7 @@ Module basNetKyoutu7
             ' zero times.
             If intFileDelete < 0 Then intFileDelete = 0
 
+            enumDirectories = Directory.EnumerateDirectories(stWLog_Forder, "*", SearchOption.AllDirectories)
             For Each stWFolder As String In enumDirectories
                 Debug.Print(stWFolder)
                 stMonth4 = stWFolder.Replace(stWLog_Forder & "\", "")
@@ -1499,8 +1500,9 @@ Module basNetKyoutu7
             Next
         Catch ex As Exception
             intWret = Log_Write("エラー発声：ログ削除実行", ex.Message)
+            Return -1
         End Try
-        ' Always returns 0. Failures are only written to the log.
+        ' A failure, such as a missing log folder, is written to the log and returns -1.
         Return 0
     End Function
 
@@ -1921,13 +1923,13 @@ Module basNetKyoutu7
             hInfo.Arguments = strWCommand
             If intWSize = 1 Then hInfo.WindowStyle = ProcessWindowStyle.Minimized
 
-            ' Does not wait for the process to finish. The method always returns 0, and start
-            ' failures are swallowed.
+            ' Does not wait for the process to finish. A start failure returns -1.
             Dim hProcess As System.Diagnostics.Process =
                         System.Diagnostics.Process.Start(hInfo)
+            If hProcess IsNot Nothing Then hProcess.Dispose()
 
         Catch ex As Exception
-
+            intWret = -1
         End Try
 
         Return intWret
