@@ -117,6 +117,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 Dim resStream As Stream = httpWebRes.GetResponseStream()
                 Dim sr As New StreamReader(resStream)
                 strWResult = sr.ReadToEnd()
+                httpWebRes.Close()
 
             Else
                 strWResult = "NG"
@@ -207,7 +208,7 @@ Module basORCA_API7_Get_Hospital_Infomation
 
         Catch ex As Exception
             strWResult = "ERROR"
-            Exit Function
+            Return strWResult
         End Try
 
         Try
@@ -218,6 +219,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 Dim sr As New StreamReader(resStream)
                 'XMLデータ取得
                 strWResult = sr.ReadToEnd()
+                httpWebRes.Close()
 
             Else
                 strWResult = "NG"
@@ -361,6 +363,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 'XMLデータ取得
                 Dim Xml As String
                 Xml = sr.ReadToEnd()
+                httpWebRes.Close()
 
                 strHospitalAddress = ""
                 strHospitalName = ""
@@ -376,8 +379,10 @@ Module basORCA_API7_Get_Hospital_Infomation
                 strWStatusCode = Xml.Substring(intWPtr + strWTypeData.Length + 9, 2)
                 If strWStatusCode = "00" Then
                     intLogResult = Set_ORCA_HospitalData(Xml)
+                    strWResult = "OK"
+                Else
+                    strWResult = "NG"
                 End If
-                strWResult = "OK"
             Else
                 strWResult = "NG"
             End If
@@ -468,7 +473,7 @@ Module basORCA_API7_Get_Hospital_Infomation
         Catch ex As Exception
             strWResult = "ERROR"
             MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            Exit Function
+            Return strWResult
         End Try
 
         Try
@@ -479,6 +484,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 'XMLデータ取得
                 Dim Xml As String
                 Xml = sr.ReadToEnd()
+                httpWebRes.Close()
 
                 strHospitalAddress = ""
                 strHospitalName = ""
@@ -494,10 +500,10 @@ Module basORCA_API7_Get_Hospital_Infomation
                 strWStatusCode = Xml.Substring(intWPtr + strWTypeData.Length + 9, 2)
                 If strWStatusCode = "00" Then
                     intLogResult = Set_ORCA_HospitalData(Xml)
+                    strWResult = "OK"
                 Else
                     strWResult = "NG"
                 End If
-                strWResult = "OK"
             Else
                 strWResult = "NG"
             End If
@@ -590,6 +596,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 'XMLデータ取得
                 Dim Xml As String
                 Xml = sr.ReadToEnd()
+                httpWebRes.Close()
 
                 Dim strWTypeData As String = "<Api_Result type="
                 Dim strWStatusCode As String
@@ -598,8 +605,10 @@ Module basORCA_API7_Get_Hospital_Infomation
                 strWStatusCode = Xml.Substring(intWPtr + strWTypeData.Length + 9, 2)
                 If strWStatusCode = "00" Then
                     intLogResult = Set_ORCA_HospitalKaData(Xml)
+                    strWResult = "OK"
+                Else
+                    strWResult = "NG"
                 End If
-                strWResult = "OK"
             Else
                 strWResult = "NG"
             End If
@@ -690,7 +699,7 @@ Module basORCA_API7_Get_Hospital_Infomation
 
         Catch ex As Exception
             strWResult = "ERROR"
-            Exit Function
+            Return strWResult
         End Try
 
         Try
@@ -702,6 +711,7 @@ Module basORCA_API7_Get_Hospital_Infomation
                 'XMLデータ取得
                 Dim Xml As String
                 Xml = sr.ReadToEnd()
+                httpWebRes.Close()
 
                 '0004
                 strWResult2 = Xml
@@ -713,10 +723,10 @@ Module basORCA_API7_Get_Hospital_Infomation
                 strWStatusCode = Xml.Substring(intWPtr + strWTypeData.Length + 9, 2)
                 If strWStatusCode = "00" Then
                     intLogResult = Set_ORCA_HospitalKaData(Xml)
+                    strWResult = "OK"
                 Else
                     strWResult = "NG"
                 End If
-                strWResult = "OK"
             Else
                 strWResult = "NG"
             End If
@@ -854,6 +864,10 @@ Module basORCA_API7_Get_Hospital_Infomation
                 strWData2 = strWData.Substring(intWDataPtr, intWDataPtrEnd - intWDataPtr)
 
                 intHospital_DoctorCount = intHospital_DoctorCount + 1
+                If intHospital_DoctorCount > UBound(strHospital_Doctorcode) Then
+                    ReDim Preserve strHospital_Doctorcode(intHospital_DoctorCount)
+                    ReDim Preserve strHospital_DoctorName(intHospital_DoctorCount)
+                End If
                 strHospital_Doctorcode(intHospital_DoctorCount) = basNetKyoutu7.Get_XML_Key_Value(strWData2, "Code")
                 strHospital_DoctorName(intHospital_DoctorCount) = basNetKyoutu7.Get_XML_Key_Value(strWData2, "WholeName")
 

@@ -86,6 +86,13 @@ Public Class OrcaTests
     End Sub
 
     <Fact>
+    Public Sub CloudDoctorRequestWithoutItsCertificateSaysError()
+        strORCA_HOST = "127.0.0.1"
+        strP12FileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".p12")
+        Assert.Equal("ERROR", ORCA_API_Get_Hospital_Doctor_Cloud())
+    End Sub
+
+    <Fact>
     Public Sub ParsersReadTheStandInsAnswers()
         Using New OrcaStandIn()
             ' Wards: number, name and short name of each Ward_Configuration_child.
