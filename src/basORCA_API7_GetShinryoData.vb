@@ -339,6 +339,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
             ' Replace is literal and case-sensitive, so each token must match the resource text
             ' exactly, including the upper-case GARROLIO_Department_Code.
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -404,6 +405,7 @@ Module basORCA_API7_GetShinryoData
                 ' StreamReader decodes as UTF-8 unless the reply starts with a byte-order mark.
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 ' The two-character result code is read at a fixed offset after the Api_Result
@@ -682,6 +684,8 @@ Module basORCA_API7_GetShinryoData
             ' Only the exact text "入院" sets "I". Unlike the Select builder, "1" is not accepted.
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
+            Else
+                strWData = strWData.Replace("Garrolio_InOut", "")
             End If
 
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -737,6 +741,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -777,6 +782,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -841,6 +847,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -883,6 +890,8 @@ Module basORCA_API7_GetShinryoData
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
+            Else
+                strWData = strWData.Replace("Garrolio_InOut", "")
             End If
 
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -947,6 +956,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -989,6 +999,8 @@ Module basORCA_API7_GetShinryoData
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
+            Else
+                strWData = strWData.Replace("Garrolio_InOut", "")
             End If
 
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -1053,6 +1065,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1092,6 +1105,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base_Dennum
+            strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -1147,6 +1161,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1188,6 +1203,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -1241,6 +1257,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1286,6 +1303,8 @@ Module basORCA_API7_GetShinryoData
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
+            Else
+                strWData = strWData.Replace("Garrolio_InOut", "")
             End If
 
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -1340,6 +1359,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1384,6 +1404,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -1444,6 +1465,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1489,6 +1511,8 @@ Module basORCA_API7_GetShinryoData
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
+            Else
+                strWData = strWData.Replace("Garrolio_InOut", "")
             End If
 
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -1551,6 +1575,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1591,6 +1616,8 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
+            strWData = strWData.Replace("Garrolio_For_Month", "1")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -1640,6 +1667,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)
@@ -1683,6 +1711,7 @@ Module basORCA_API7_GetShinryoData
         Try
 
             strWData = strShinryon_Base
+            strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
             strWData = strWData.Replace("GARROLIO_Department_Code", strWKaCode)
@@ -1744,6 +1773,7 @@ Module basORCA_API7_GetShinryoData
                 Dim ResStream As Stream = Result.GetResponseStream()
                 Dim ResReader As StreamReader = New StreamReader(ResStream)
                 Dim ResString As String = ResReader.ReadToEnd()
+                Result.Close()
                 strWBuffer = "<Api_Result type="
                 intWResult = ResString.IndexOf(strWBuffer)
                 strWResultCode = ResString.Substring(intWResult + strWBuffer.Length + 9, 2)

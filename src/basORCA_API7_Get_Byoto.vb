@@ -371,6 +371,7 @@ Module basORCA_API7_Get_Byoto
                 Dim myStreamReader As StreamReader = New StreamReader(myStream)
                 '読み取りを行う
                 Dim body As String = myStreamReader.ReadToEnd()
+                myHttpWebRes.Close()
 
                 lngTimes = Write_LogData("API送信結果（病室情報取得）:", body)
 
@@ -494,6 +495,7 @@ Module basORCA_API7_Get_Byoto
                 Dim myStreamReader As StreamReader = New StreamReader(myStream)
                 '読み取りを行う
                 Dim body As String = myStreamReader.ReadToEnd()
+                myHttpWebRes.Close()
 
                 strWResult = Get_XML_Key_Value(body, "Api_Result")
 

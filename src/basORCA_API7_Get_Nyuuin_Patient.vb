@@ -96,6 +96,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
 
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)
@@ -303,6 +304,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
 
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)
@@ -522,6 +524,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
 
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)
@@ -630,6 +633,7 @@ Module basORCA_API7_Get_Nyuuin_Patient
                 objStreamBody = objWebResponse.GetResponseStream()
                 Dim objStreamReader As New StreamReader(objStreamBody)
                 strResponseString = objStreamReader.ReadToEnd()
+                objWebResponse.Close()
                 strWkey = "<Api_Result type="
                 intResult = strResponseString.IndexOf(strWkey)
                 strWResult = strResponseString.Substring(intResult + strWkey.Length + 9, 2)

@@ -86,6 +86,15 @@ Public Class OrcaTests
     End Sub
 
     <Fact>
+    Public Sub RoomRequestsLetTheNextRequestsThrough()
+        Using New OrcaStandIn()
+            For i As Integer = 1 To 3
+                Assert.StartsWith("00", ORCA_API_Get_Room_Select(strORCA_HOST, "2026-11-01", "01"))
+            Next
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CloudDoctorRequestWithoutItsCertificateSaysError()
         strORCA_HOST = "127.0.0.1"
         strP12FileName = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".p12")
