@@ -1,12 +1,9 @@
 Option Strict Off
 Option Explicit On
-Imports VB = Microsoft.VisualBasic
 Imports System
 Imports System.Text
 Imports System.Net
 Imports System.IO
-Imports VBReport8.CellReport.Base
-Imports VBReport8.Viewer
 
 Imports System.Net.Security
 Imports System.Security.Cryptography.X509Certificates

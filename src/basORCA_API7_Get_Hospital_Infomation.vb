@@ -1,4 +1,3 @@
-Imports VBReport8.Document
 Imports System.Net
 Imports System.Text
 Imports System.IO
