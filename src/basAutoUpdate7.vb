@@ -180,7 +180,6 @@ Module basAutoUpdate7
         Dim strAPP As String = Get_AppExeName2()
         Dim strPATH As String = Get_AppPath2() & "\"
         Dim strFilename As String = strUpdateLocal & "\" & Get_AppExeName2() & ".exe"      'ローカル対応
-        Dim strWork As String = ""
 
         Try
             '最新版のGET（ファイル名を変えてダウンロード）
@@ -248,7 +247,6 @@ Module basAutoUpdate7
         Dim strPDF As String = "manual.pdf"
         Dim strPATH As String = Get_AppPath2() & "\"
         Dim strFilename As String = strUpdateLocal & "\" & Get_AppExeName2() & ".pdf"      'ローカル対応
-        Dim strWork As String = ""
 
         Try
             '最新版のGET（ファイル名を変えてダウンロード）

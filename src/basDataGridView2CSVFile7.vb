@@ -16,15 +16,9 @@ Module basDataGridView2CSVFile7
     Public Function CSV2DGV(ByVal strWFile As String, ByVal objDGV As DataGridView) As Integer
         'Declarations ----------------
         Dim intRet As Integer = 0                                                       '戻り値
-        Dim intGrid_RecordCount As Integer = 0                                          'Print対象件数
         Dim WorkRecordCount As Integer = 0
         Dim WorkColumnCount As Integer = 0
-        Dim Work As String = ""
-        Dim iPage As Integer = 0
-        Dim i As Integer = 0
         Dim cnt As Integer = 0
-        Dim p_cnt As Integer = 0
-        Dim intColumn_ID As Integer = 0
         Dim intCol As Integer = 0
 
         '
@@ -84,15 +78,9 @@ Module basDataGridView2CSVFile7
     Public Function CSV2DGV2(ByVal strWFile As String, ByVal objDGV As DataGridView) As Integer
         'Declarations ----------------
         Dim intRet As Integer = 0                                                       '戻り値
-        Dim intGrid_RecordCount As Integer = 0                                          'Print対象件数
         Dim WorkRecordCount As Integer = 0
         Dim WorkColumnCount As Integer = 0
-        Dim Work As String = ""
-        Dim iPage As Integer = 0
-        Dim i As Integer = 0
         Dim cnt As Integer = 0
-        Dim p_cnt As Integer = 0
-        Dim intColumn_ID As Integer = 0
         Dim intCol As Integer = 0
         Dim intHead As Integer = 0
 
@@ -154,20 +142,11 @@ Module basDataGridView2CSVFile7
     Public Function CSV2DGV3(ByVal strWFile As String, ByVal objDGV As DataGridView, ByVal blnHeader As Boolean) As Integer
         'Declarations ----------------
         Dim intRet As Integer = 0                                                       '戻り値
-        Dim intGrid_RecordCount As Integer = 0                                          'Print対象件数
         Dim WorkRecordCount As Integer = 0
         Dim WorkColumnCount As Integer = 0
-        Dim Work As String = ""
-        Dim iPage As Integer = 0
-        Dim i As Integer = 0
         Dim cnt As Integer = 0
-        Dim p_cnt As Integer = 0
-        Dim intColumn_ID As Integer = 0
         Dim intCol As Integer = 0
         Dim AverageWidth As Integer = 0
-        Dim MaxWidth As Integer = 0
-        Dim MinWidth As Integer = 0
-        Dim FlexWidth As Integer = 0
         Dim intHead As Integer = 0
 
         '
@@ -268,20 +247,11 @@ Module basDataGridView2CSVFile7
     Public Function CSV2DGV4(ByVal strWFile As String, ByVal objDGV As DataGridView, ByVal blnHeader As Boolean) As Integer
         'Declarations ----------------
         Dim intRet As Integer = 0                                                       '戻り値
-        Dim intGrid_RecordCount As Integer = 0                                          'Print対象件数
         Dim WorkRecordCount As Integer = 0
         Dim WorkColumnCount As Integer = 0
-        Dim Work As String = ""
-        Dim iPage As Integer = 0
-        Dim i As Integer = 0
         Dim cnt As Integer = 0
-        Dim p_cnt As Integer = 0
-        Dim intColumn_ID As Integer = 0
         Dim intCol As Integer = 0
         Dim AverageWidth As Integer = 0
-        Dim MaxWidth As Integer = 0
-        Dim MinWidth As Integer = 0
-        Dim FlexWidth As Integer = 0
         Dim intHead As Integer = 0
 
         '
@@ -416,7 +386,7 @@ Module basDataGridView2CSVFile7
     Private Function Set_Grid_Header(ByVal objWDGV As DataGridView, ByVal intWRowCount As Integer, ByVal strWData() As String, ByVal blnHead As Boolean) As Integer
         'Declarations ----------------
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim intRet, intCount As Integer
+        Dim intCount As Integer
         Dim AverageWidth As Integer
         With objWDGV
             AverageWidth = CInt(Math.Floor((objWDGV.Width) / (intWRowCount)))

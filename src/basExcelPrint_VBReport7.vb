@@ -33,15 +33,10 @@ Module basExcelPrint_VBReport7
 
         Dim strWCSVHead() As String
         Dim strWCSV() As String
-        Dim strWToken() As String = {","}
         Dim strWT As String = Environment.NewLine
 
         Dim strWCol As Integer
 
-        Dim strWVCEL2 As String = ""
-        Dim strWVCEL3 As String = ""
-        Dim strWVPosA As String = ""
-        Dim strWVPosB As String = ""
 
 
         Try

@@ -23,7 +23,6 @@ Module basNetKyoutu7
     Public Function Add_Cell(strWCell As String, intWAdd As Integer) As String
         Dim strWData As String = ""
         Dim intWData As Integer = 0
-        Dim intTry As Integer = 0
         Dim intWLenght As Integer = 0
 
         Dim strWCellWork As String = ""
@@ -889,7 +888,6 @@ Module basNetKyoutu7
         Dim strWork As String = "" '対象データ
         Dim strWretu As String = ""
         Dim intCnt As Integer = 0
-        Dim intCnt2 As Integer = 0
         Dim intI As Integer = 0
 
         Try
@@ -1046,7 +1044,6 @@ Module basNetKyoutu7
     '/// <returns></returns>
     Function Get_FileNameInFullPath7(strWorkFull As String) As String
         Dim intWorkPosa As Integer = 0
-        Dim intWorkD As Integer = 0
         Dim straWork As String
         Dim straWork2 As String = ""
         Dim intWorkIvironmenl As Integer = 0
@@ -1073,7 +1070,6 @@ Module basNetKyoutu7
     '/// <returns>ファイル名（拡張子含む）</returns>
     Function Get_FileNameInURL7(strwFullURL As String) As String
         Dim intWorkPosa As Integer = 0
-        Dim intWorkD As Integer = 0
         Dim straWork As String
         Dim straWork2 As String = ""
         Dim intWorkIvironmenl As Integer = 0
@@ -1141,8 +1137,6 @@ Module basNetKyoutu7
     '/// <returns></returns>
     Function Get_Forder_FullPath(strWFullFileName As String) As String
         Dim intWorkPosa As Integer = 0
-        Dim intWFirstPos As Integer = 0
-        Dim intWorkD As Integer = 0
         Dim straWork As String
         Dim straWork2 As String = ""
         Dim intWorkIvironmenl As Integer = 0

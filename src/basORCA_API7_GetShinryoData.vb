@@ -102,15 +102,12 @@ Module basORCA_API7_GetShinryoData
         Dim strWJson As String = ""
         Dim strWJson2 As String = ""
         Dim intWCount As Integer = 0
-        Dim strWName As String = ""
         Dim strWKubun As String = ""
-        Dim strWCode As String = ""
         Dim intStartPosition2 As Integer = 0
         Dim intEndPosition2 As Integer = 0
         Dim StrWDay As String = ""
         Dim strWHitDay As String = ""
         Dim strWName2 As String = ""
-        Dim strWKubun2 As String = ""
         Dim strWCode2 As String = ""
 
         ' Holds up to 31 hit days at indexes 1 to 31. Index 0 is never used.
@@ -322,12 +319,9 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
         Dim strWApiUrl As String = ""
@@ -435,8 +429,6 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Select(ByVal strWURL As String, ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWPar As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
 
         Try
@@ -488,11 +480,8 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Select_Cloud(ByVal strWData As String, ByVal strWPar As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
         Dim strWErrorMsg As String = ""
@@ -588,11 +577,8 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Select_Onpremises(ByVal strWData As String, ByVal strWPar As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
         Dim strWErrorMsg As String = ""
@@ -663,12 +649,9 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data2(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
         Dim strWApiUrl As String = ""
@@ -764,15 +747,11 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Cloud(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -869,15 +848,11 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Cloud2(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -978,15 +953,11 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Data_Cloud3(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1088,12 +1059,9 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_DataDenNum(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWDenNum As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
         Dim strWApiUrl As String = ""
@@ -1185,15 +1153,12 @@ Module basORCA_API7_GetShinryoData
     Public Function ORCA_API_Get_Shinryo_Toyaku_Check(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
         Dim intResult As Integer = 0
-        Dim strWDataName As String = ""
         Dim strWData As String = ""
         Dim intResult2 As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1282,15 +1247,12 @@ Module basORCA_API7_GetShinryoData
     Public Function ORCA_API_Get_Shinryo_Toyaku_Check2(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
         Dim intResult As Integer = 0
-        Dim strWDataName As String = ""
         Dim strWData As String = ""
         Dim intResult2 As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1386,15 +1348,12 @@ Module basORCA_API7_GetShinryoData
     Public Function ORCA_API_Get_Shinryo_Toyaku_Check_Cloud(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
         Dim intResult As Integer = 0
-        Dim strWDataName As String = ""
         Dim strWData As String = ""
         Dim intResult2 As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1490,15 +1449,12 @@ Module basORCA_API7_GetShinryoData
     Public Function ORCA_API_Get_Shinryo_Toyaku_Check_Cloud2(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String, ByVal strWGainyu As String) As String
         Dim strWResult As String = ""
         Dim intResult As Integer = 0
-        Dim strWDataName As String = ""
         Dim strWData As String = ""
         Dim intResult2 As Integer = 0
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1599,8 +1555,6 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Zaiten(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
@@ -1693,15 +1647,11 @@ Module basORCA_API7_GetShinryoData
     ''' </summary>
     Public Function ORCA_API_Get_Shinryo_Zaiten_Cloud(ByVal strWPTNum As String, ByVal strWMonth As String, ByVal strWKaCode As String, ByVal strWCombi As String) As String
         Dim strWResult As String = ""
-        Dim strWDataName As String = ""
-        Dim intResult As Integer = 0
         Dim strWData As String = ""
         Dim Result As System.Net.HttpWebResponse = Nothing
         Dim intWResult As Integer = 0
-        Dim intWCount As Integer = 0
         Dim strWBuffer As String = ""
         Dim strWResultCode As String = ""
-        Dim strWErrorMsg As String = ""
         Dim strWApiUrl As String = ""
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
@@ -1799,16 +1749,12 @@ Module basORCA_API7_GetShinryoData
     ''' returns 0. Callers read the shared arrays and intShinryoData_Count.
     ''' </summary>
     Public Function Set_ORCA_Shinryo_Data(ByVal strWWData As String) As Integer
-        Dim intResult As Integer = 0
         Dim ii As Integer = 0
         Dim jj As Integer = 0
         Dim intStartPosition As Integer = 0
         Dim intEndPosition As Integer = 0
-        Dim strWEachData As String = ""
-        Dim strWDetailData As String = ""
         Dim intZaiCount As Integer = 0
         Dim intDayCount As Integer = 0
-        Dim intFindPosition As Integer = 0
         Dim strJson As String = ""
         Dim strJson2 As String = ""
         Dim intStartPosition2 As Integer = 0
@@ -1899,7 +1845,6 @@ Module basORCA_API7_GetShinryoData
     ''' stays 0.
     ''' </summary>
     Public Function Set_ORCA_Shinryo_Toyaku(ByVal strWWData As String) As Integer
-        Dim intResult As Integer = 0
         Dim ii As Integer = 0
         Dim jj As Integer = 0
         Dim intStartPosition As Integer = 0
@@ -1908,19 +1853,13 @@ Module basORCA_API7_GetShinryoData
         Dim strWDetailData As String = ""
         Dim intZaiCount As Integer = 0
         Dim intDayCount As Integer = 0
-        Dim intFindPosition As Integer = 0
-        Dim strJson As String = ""
-        Dim strJson2 As String = ""
         Dim intStartPosition2 As Integer = 0
         Dim intEndPosition2 As Integer = 0
 
-        Dim strWName As String = ""
-        Dim strWName2 As String = ""
         Dim strWKubun As String = ""
         Dim strWDepartCode As String = ""
         Dim strWDepartName As String = ""
         Dim strWDoctorCode As String = ""
-        Dim strWDoctorName As String = ""
         Dim strWHoken As String = ""
         Dim strWSyoho As String = ""
         Dim strWSyohoWork As String = ""
@@ -2065,7 +2004,6 @@ Module basORCA_API7_GetShinryoData
     ''' counts; any other value adds to what earlier calls left. Always returns 0.
     ''' </summary>
     Public Function Set_ORCA_Shinryo_Toyaku2(ByVal strWWData As String, ByVal intWNumber As Integer) As Integer
-        Dim intResult As Integer = 0
         Dim ii As Integer = 0
         Dim jj As Integer = 0
         Dim intStartPosition As Integer = 0
@@ -2074,19 +2012,13 @@ Module basORCA_API7_GetShinryoData
         Dim strWDetailData As String = ""
         Dim intZaiCount As Integer = 0
         Dim intDayCount As Integer = 0
-        Dim intFindPosition As Integer = 0
-        Dim strJson As String = ""
-        Dim strJson2 As String = ""
         Dim intStartPosition2 As Integer = 0
         Dim intEndPosition2 As Integer = 0
 
-        Dim strWName As String = ""
-        Dim strWName2 As String = ""
         Dim strWKubun As String = ""
         Dim strWDepartCode As String = ""
         Dim strWDepartName As String = ""
         Dim strWDoctorCode As String = ""
-        Dim strWDoctorName As String = ""
         Dim strWHoken As String = ""
         Dim strWSyoho As String = ""
         Dim strWSyohoWork As String = ""
@@ -2256,7 +2188,6 @@ Module basORCA_API7_GetShinryoData
     ''' at all. Always returns 0.
     ''' </summary>
     Public Function Set_ORCA_Shinryo_Toyaku_Ingai(ByVal strWWData As String, StrWIngai As String) As Integer
-        Dim intResult As Integer = 0
         Dim ii As Integer = 0
         Dim jj As Integer = 0
         Dim intStartPosition As Integer = 0
@@ -2265,19 +2196,13 @@ Module basORCA_API7_GetShinryoData
         Dim strWDetailData As String = ""
         Dim intZaiCount As Integer = 0
         Dim intDayCount As Integer = 0
-        Dim intFindPosition As Integer = 0
-        Dim strJson As String = ""
-        Dim strJson2 As String = ""
         Dim intStartPosition2 As Integer = 0
         Dim intEndPosition2 As Integer = 0
 
-        Dim strWName As String = ""
-        Dim strWName2 As String = ""
         Dim strWKubun As String = ""
         Dim strWDepartCode As String = ""
         Dim strWDepartName As String = ""
         Dim strWDoctorCode As String = ""
-        Dim strWDoctorName As String = ""
         Dim strWHoken As String = ""
         Dim strWSyoho As String = ""
         Dim strWSyohoWork As String = ""
@@ -2422,12 +2347,6 @@ Module basORCA_API7_GetShinryoData
     End Function
 
     Public Function Set_ORCA_Shinryo_Zaiten(ByVal strWData As String) As Integer
-        Dim intResult As Integer = 0
-        Dim intstartPosition As Integer = 0
-        Dim intEndPosition As Integer = 0
-        Dim strWBuffer As String = ""
-        Dim strJson As String = ""
-        Dim intZaiCount As Integer = 0
         Try
 
         Catch ex As Exception

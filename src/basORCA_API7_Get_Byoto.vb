@@ -26,21 +26,11 @@ Module basORCA_API7_Get_Byoto
 
         Dim strWResult As String = ""
 
-        Dim strSendData As String = ""
 
-        Dim strWUrl As String = ""
 
-        Dim lngST As Integer = 0
-        Dim lngED As Integer = 0
         Dim lngTimes As Integer = 0
 
-        Dim strWApi_result As String = ""
-        Dim strWApi_result_message As String = ""
-        Dim strWTimes As String = ""
-        Dim strWSend_DateTime As String = ""
-        Dim strWReceipt_DateTime As String = ""
 
-        Dim wReady As Integer = 0
 
         '戻り値を格納するWebResponseを宣言
         Dim myHttpWebRes As HttpWebResponse = Nothing
@@ -137,15 +127,7 @@ Module basORCA_API7_Get_Byoto
 
         Dim strWResult As String = ""
 
-        Dim strWApi_result As String = ""
-        Dim strWApi_result_message As String = ""
-        Dim strWTimes As String = ""
-        Dim strWSend_DateTime As String = ""
-        Dim strWReceipt_DateTime As String = ""
 
-        Dim lngST As Integer = 0
-        Dim lngED As Integer = 0
-        Dim lngWork As Integer = 0
         Dim lngTimes As Integer = 0
 
         Cursor.Current = Cursors.WaitCursor
@@ -259,7 +241,6 @@ Module basORCA_API7_Get_Byoto
         Dim strWData As String = ""
         Dim strWResult As String = ""
 
-        Dim lngST As Integer = 0
         Dim lngTimes As Integer = 0
 
         Try
@@ -292,21 +273,11 @@ Module basORCA_API7_Get_Byoto
 
         Dim strWResult As String = ""
 
-        Dim strSendData As String = ""
 
-        Dim strWUrl As String = ""
 
-        Dim lngST As Integer = 0
-        Dim lngED As Integer = 0
         Dim lngTimes As Integer = 0
 
-        Dim strWApi_result As String = ""
-        Dim strWApi_result_message As String = ""
-        Dim strWTimes As String = ""
-        Dim strWSend_DateTime As String = ""
-        Dim strWReceipt_DateTime As String = ""
 
-        Dim wReady As Integer = 0
 
         '戻り値を格納するWebResponseを宣言
         Dim myHttpWebRes As HttpWebResponse = Nothing
@@ -403,15 +374,7 @@ Module basORCA_API7_Get_Byoto
 
         Dim strWResult As String = ""
 
-        Dim strWApi_result As String = ""
-        Dim strWApi_result_message As String = ""
-        Dim strWTimes As String = ""
-        Dim strWSend_DateTime As String = ""
-        Dim strWReceipt_DateTime As String = ""
 
-        Dim lngST As Integer = 0
-        Dim lngED As Integer = 0
-        Dim lngWork As Integer = 0
         Dim lngTimes As Integer = 0
 
         Cursor.Current = Cursors.WaitCursor
@@ -525,7 +488,6 @@ Module basORCA_API7_Get_Byoto
         Dim strWData As String = ""
         Dim strWResult As String = ""
 
-        Dim lngST As Integer = 0
         Dim lngTimes As Integer = 0
 
         Try
@@ -560,10 +522,7 @@ Module basORCA_API7_Get_Byoto
 
         Dim lngST As Integer = 0
         Dim lngED As Integer = 0
-        Dim lngREP As Integer = 0
-        Dim lngTimes As Integer = 0
 
-        Dim strWUbuf As String = ""
         Dim strWSData As String = ""
 
         Dim LNG_Start As Integer = 0
@@ -629,10 +588,7 @@ Module basORCA_API7_Get_Byoto
 
         Dim lngST As Integer = 0
         Dim lngED As Integer = 0
-        Dim lngREP As Integer = 0
-        Dim lngTimes As Integer = 0
 
-        Dim strWUbuf As String = ""
         Dim strWSData As String = ""
 
         Dim LNG_Start As Integer = 0

@@ -44,16 +44,9 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Doctor() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
-        Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
@@ -135,18 +128,11 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Doctor_Cloud() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
-        Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' 通信用URL
         Dim strWAPPURL As String = ""
@@ -288,16 +274,10 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Infomation() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
         Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
@@ -399,23 +379,16 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Infomation_Cloud() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
         Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' 通信用URL
         Dim strWAPPURL As String = ""
         Dim objEncoding As Encoding
-        Dim strWResult2 As String = ""
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -521,16 +494,10 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Ka() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
         Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
@@ -626,18 +593,12 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function ORCA_API_Get_Hospital_Ka_Cloud() As String
 
         Dim strWResult As String = ""
-        Dim strWErrorMessage As String = ""
         Dim intLogResult As Integer = 0
         Dim strWAPIData As String = ""
 
         ' レスポンスデータ
         Dim httpWebRes As HttpWebResponse = Nothing
-        Dim intDataCount As Integer = 0
-        Dim strWGetValue As String = ""
         Dim intWPtr As Integer = 0
-        Dim intWPtr2 As Integer = 0
-        Dim strWStartValue As String = ""
-        Dim strWEndValue As String = ""
 
         ' 通信用URL
         Dim strWAPPURL As String = ""
@@ -772,11 +733,9 @@ Module basORCA_API7_Get_Hospital_Infomation
 
     Public Function Set_ORCA_HospitalData(ByVal strWData As String) As Integer
         Dim intReturn As Integer = 0
-        Dim intLogResult As Integer = 0
         Dim intWDataPtrStart As Integer = 0
         Dim intWDataPtrEnd As Integer = 0
         Dim strWFind As String = ""
-        Dim strWAPIData As String = ""
 
         Try
 
@@ -841,12 +800,9 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function Set_ORCA_HospitalDoctorData(ByVal strWData As String) As Integer
 
         Dim intReturn As Integer = 0
-        Dim intLogResult As Integer = 0
         Dim intWDataPtr As Integer = 0
         Dim intWDataPtrStart As Integer = 0
         Dim intWDataPtrEnd As Integer = 0
-        Dim strWFind As String = ""
-        Dim strWAPIData As String = ""
         Dim strWData2 As String = ""
 
         Try
@@ -888,12 +844,9 @@ Module basORCA_API7_Get_Hospital_Infomation
     Public Function Set_ORCA_HospitalKaData(ByVal strWData As String) As Integer
 
         Dim intReturn As Integer = 0
-        Dim intLogResult As Integer = 0
         Dim intWDataPtr As Integer = 0
         Dim intWDataPtrStart As Integer = 0
         Dim intWDataPtrEnd As Integer = 0
-        Dim strWFind As String = ""
-        Dim strWAPIData As String = ""
         Dim strWData2 As String = ""
 
         Try

@@ -42,7 +42,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
         Dim strRequest As String = ""
 
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -126,7 +125,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
 
         Dim intReturn As Integer = 0
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -220,7 +218,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
         Dim objWebResponse As HttpWebResponse = Nothing
 
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -338,7 +335,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
         Dim objWebResponse As HttpWebResponse = Nothing
 
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -438,7 +434,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
     Public Function ORCA_API_Get_Nyuin_Patient_Select3(strWURL As String, strWData As String) As String
 
         Dim strResult As String = ""
-        Dim strResponseString As String = ""
 
         Dim intReturn As Integer = 0
 
@@ -467,7 +462,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
 
         Dim intReturn As Integer = 0
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -558,7 +552,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
         Dim objWebResponse As HttpWebResponse = Nothing
 
         Dim intResult As Integer = 0
-        Dim intEndResult As Integer = 0
         Dim strWkey As String = ""
         Dim strWResult As String = ""
 
@@ -656,7 +649,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
     Public Function ORCA_API_Get_Nyuin_Patient_Tandoku_Select(strWURL As String, strWData As String) As String
 
         Dim strResult As String = ""
-        Dim strResponseString As String = ""
 
         Dim intReturn As Integer = 0
 
@@ -686,7 +678,6 @@ Module basORCA_API7_Get_Nyuuin_Patient
         Dim intStart As Integer = 0
         Dim intEndResult As Integer = 0
 
-        Dim strLine As String = ""
         Dim strSource As String = ""
         Dim intLogReturn As Integer = 0
 

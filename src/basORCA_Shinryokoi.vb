@@ -36,7 +36,6 @@ Module basORCA_Shinryokoi
                                 ByVal strWJKubun1 As String, ByVal strWJKubun2 As String, ByVal strWJKubun3 As String, _
                                 ByVal strWJKubun4 As String, ByVal strWJKubun5 As String, ByVal strWJKubun6 As String, ByVal strWJKubun7 As String) As Boolean
         Check_Kubun = False
-        Dim intCount As Integer = 0
         Dim strDatail As String = ""
 
         Try
@@ -133,10 +132,6 @@ Module basORCA_Shinryokoi
         Dim ret As Integer
         Dim strSystem_Name As String
         Dim strIniFilePath As String
-        Dim str病棟コード As String = ""
-        Dim str病棟名 As String = ""
-        Dim strByoto_Code As String = ""
-        Dim strByoto_Name As String = ""
 
         '-------------------------------------------------------------------------------
         'INIファイル読み込み★
@@ -281,9 +276,6 @@ NextLoop:
         Dim ret As Integer
         Dim strSystem_Name As String
         Dim strIniFilePath As String
-        Dim strByoto_Code As String = ""
-        Dim strByoto_Name As String = ""
-        Dim intCount As Integer = 0
 
         strIniFilePath = Get_AppPath2()
         '----------------------------------------------------------------------------------

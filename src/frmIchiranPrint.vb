@@ -5,9 +5,7 @@ Public Class frmIchiranPrint
     Private Sub frmIchiranPrint_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Dim ret As Integer = 0
-        Dim aryTitle(10) As String
         Dim aryColTitle(20) As String '各列タイトル（Excel項目名）
-        Dim intColCnt As Integer = 0
         Dim strTemplate_PathName As String
         strTemplate_PathName = Get_AppPath2() + "\診療行為別集計.xlsx"
         Me.Icon = frmMain.Icon

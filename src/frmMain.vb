@@ -118,7 +118,7 @@ Public Class frmMain
     End Sub
 
     Private Sub cmdByoto_Click(sender As Object, e As EventArgs) Handles cmdByoto.Click
-        Dim strResult As String = ORCA_API_Get_Byoto_Select(strORCA_HOST, Date.Today.ToString("yyyy-MM-dd"))
+        ORCA_API_Get_Byoto_Select(strORCA_HOST, Date.Today.ToString("yyyy-MM-dd"))
         Dim objWork As New frmOption
         objWork.ShowDialog()
         objWork.Dispose()
