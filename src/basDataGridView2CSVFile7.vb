@@ -46,7 +46,7 @@ Module basDataGridView2CSVFile7
                     WorkRecordCount += 1
                     .Rows.Add()
                     For intCol = 0 To WorkColumnCount
-                        .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                        .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                     Next
                     cnt += 1
                     Application.DoEvents()
@@ -106,7 +106,7 @@ Module basDataGridView2CSVFile7
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
-                                .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                                .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                             Next
                             cnt += 1
                         End If
@@ -184,7 +184,7 @@ Module basDataGridView2CSVFile7
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
-                                .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                                .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                             Next
                             cnt += 1
                         End If
@@ -211,7 +211,7 @@ Module basDataGridView2CSVFile7
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
-                                .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                                .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                             Next
                             cnt += 1
                         End If
@@ -289,7 +289,7 @@ Module basDataGridView2CSVFile7
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
-                                .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                                .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                             Next
                             cnt += 1
                         End If
@@ -316,7 +316,7 @@ Module basDataGridView2CSVFile7
                             WorkRecordCount += 1
                             .Rows.Add()
                             For intCol = 0 To WorkColumnCount
-                                .Rows(WorkRecordCount).Cells(intCol).Value = CStr(currentRow(intCol))
+                                .Rows(WorkRecordCount).Cells(intCol).Value = currentRow(intCol)
                             Next
                             cnt += 1
                         End If
