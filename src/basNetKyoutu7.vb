@@ -23,13 +23,13 @@ Module basNetKyoutu7
     Public Function Add_Cell(strWCell As String, intWAdd As Integer) As String
         Dim strWData As String = ""
         Dim intWData As Integer = 0
-        Dim intWLenght As Integer = 0
+        Dim intWLength As Integer = 0
 
         Dim strWCellWork As String = ""
         Dim strCellWork2 As String = ""
 
         Try
-            intWLenght = strWCell.Length
+            intWLength = strWCell.Length
             ' The second character decides the column width: a digit means a one-letter column
             ' ("A1"), otherwise two letters ("AB10"). Only the row number changes, so "A1" with 8
             ' gives "A9". Three-letter columns, or input shorter than two characters, end in the
@@ -37,10 +37,10 @@ Module basNetKyoutu7
             strCellWork2 = strWCell.Substring(1, 1)
             If Regex.IsMatch(strCellWork2, "^[0-9]+$") = True Then
                 strWCellWork = strWCell.Substring(0, 1)
-                intWData = Integer.Parse(strWCell.Substring(1, intWLenght - 1))
+                intWData = Integer.Parse(strWCell.Substring(1, intWLength - 1))
             Else
                 strWCellWork = strWCell.Substring(0, 2)
-                intWData = Integer.Parse(strWCell.Substring(2, intWLenght - 2))
+                intWData = Integer.Parse(strWCell.Substring(2, intWLength - 2))
             End If
             strWData = strWCellWork & (intWData + intWAdd).ToString
         Catch ex As Exception
@@ -287,11 +287,11 @@ Module basNetKyoutu7
     ''' </summary>
     ''' <param name="objWColor"></param>
     ''' <returns></returns>
-    Public Function Chose_Color(ByVal objWColor As Color) As Color
+    Public Function Choose_Color(ByVal objWColor As Color) As Color
         Dim objWork As System.Windows.Forms.ColorDialog
         objWork = New ColorDialog
         ' Returns the passed colour when the dialog is cancelled.
-        Chose_Color = objWColor
+        Choose_Color = objWColor
 
         objWork.Color = objWColor    '初期選択色
         objWork.FullOpen = True     '色の作製ボタンの表示
@@ -305,11 +305,11 @@ Module basNetKyoutu7
         objWork.ShowHelp = True     'ヘルプボタンを表示
 
         If objWork.ShowDialog() = DialogResult.OK Then
-            Chose_Color = objWork.Color
+            Choose_Color = objWork.Color
         End If
         objWork.Dispose()
 
-        Return Chose_Color
+        Return Choose_Color
     End Function
 
     ''' <summary>
@@ -429,7 +429,7 @@ Module basNetKyoutu7
     ''' <param name="strwData">対象データ</param>
     ''' <param name="strwFormat">空白の場合yyyy/MM/dd</param>
     ''' <returns>空白の場合""を返す</returns>
-    Public Function CovertData_YYYYMMDD(strwData As String, strwFormat As String) As String
+    Public Function ConvertData_YYYYMMDD(strwData As String, strwFormat As String) As String
         Dim strwRet As String = ""
         Dim strwWork As String = ""
         Dim strwFormat2 As String = ""
@@ -458,7 +458,7 @@ Module basNetKyoutu7
     ''' <param name="strwData">対象データ</param>
     ''' <param name="intwFlag">1-> "H25年09月25日"</param>
     ''' <returns>空白の場合""を返す</returns>
-    Public Function CovertData_YYYYMMDD_Wareki(strwData As String, intwFlag As Integer) As String
+    Public Function ConvertData_YYYYMMDD_Wareki(strwData As String, intwFlag As Integer) As String
         Dim dtwDt As Date
         Dim strwRet As String = ""
         Dim strwWork As String = ""
@@ -468,7 +468,7 @@ Module basNetKyoutu7
         Dim wastr() As String = {"M", "T", "S", "H", "R"}
         Dim stWGengou As String = ""
 
-        CovertData_YYYYMMDD_Wareki = ""
+        ConvertData_YYYYMMDD_Wareki = ""
 
         If strwData.Length = 0 Then
             Return ""
@@ -979,12 +979,12 @@ Module basNetKyoutu7
     ''' </summary>
     ''' <param name="strWFileName">フルパスファイル名</param>
     ''' <param name="strWPath">初期フルパス：MyDocuments "の場合Temp</param>
-    '''<param name="strWFillter">"XML files (*.xml)|*.xml"</param>
+    '''<param name="strWFilter">"XML files (*.xml)|*.xml"</param>
     '''<param name="strWTitle">タイトル処理名</param>'''
     ''' <returns></returns>
     Public Function Get_FileName(strWFileName As String,
                                 strWPath As String,
-                                strWFillter As String,
+                                strWFilter As String,
                                 strWTitle As String) As String
         Dim strWRet As String
 
@@ -999,7 +999,7 @@ Module basNetKyoutu7
             ofd.InitialDirectory = strWPath
             'オプション設定
             '[ファイルの種類]に表示する選択肢を指定する
-            ofd.Filter = strWFillter
+            ofd.Filter = strWFilter
             '[ファイルの種類]ではじめに選択されるものを指定する
             ofd.FilterIndex = 1
             'タイトルを設定する
@@ -1093,14 +1093,14 @@ Module basNetKyoutu7
     '/// リストボックスに指定フォルダ内のファイルを作成
     '/// </summary>
     '/// <param name="strWForder">フォルダ名</param>
-    '/// <param name="strWFillter">検索条件</param>
+    '/// <param name="strWFilter">検索条件</param>
     '/// <param name="objListBox">対象リストボックス</param>
-    Public Sub Get_Files_AddListbox(strWForder As String, strWFillter As String, ByRef objListBox As ListBox)
+    Public Sub Get_Files_AddListbox(strWForder As String, strWFilter As String, ByRef objListBox As ListBox)
         Dim fes() As String
 
         ' AllDirectories includes subfolders, and the entries are full paths. GetFiles runs before
         ' Clear, so if it throws the list keeps its old items.
-        fes = Directory.GetFiles(strWForder, strWFillter, SearchOption.AllDirectories)
+        fes = Directory.GetFiles(strWForder, strWFilter, SearchOption.AllDirectories)
         objListBox.Items.Clear()
         objListBox.Items.AddRange(fes)
     End Sub
@@ -1616,12 +1616,12 @@ Module basNetKyoutu7
     ''' </summary>
     ''' <param name="strWFileName">フルパスファイル名</param>
     ''' <param name="strWPath">初期フルパス：MyDocuments の場合Temp</param>
-    ''' <param name="strWFillter">"XML files (*.xml)|*.xml"</param>
+    ''' <param name="strWFilter">"XML files (*.xml)|*.xml"</param>
     ''' <param name="strWTitle">"保存ダイアログのタイトル"</param>
     ''' <returns></returns>
     Public Function Save_FileName(strWFileName As String,
                                   strWPath As String,
-                                  strWFillter As String,
+                                  strWFilter As String,
                                   strWTitle As String) As String
         Dim strWRet As String = ""
         Dim ofd As SaveFileDialog = New SaveFileDialog()
@@ -1632,7 +1632,7 @@ Module basNetKyoutu7
         ofd.InitialDirectory = strWPath
         'オプション設定
         '[ファイルの種類]に表示する選択肢を指定する
-        ofd.Filter = strWFillter
+        ofd.Filter = strWFilter
         '[ファイルの種類]ではじめに選択されるものを指定する
         ofd.FilterIndex = 1
 

@@ -44,8 +44,8 @@ Module basORCA_API7
     ''' host with a port, a scheme or a different path does not match. The rpc entry matches only
     ''' with its path and trailing slash.
     ''' </summary>
-    Public Function Check_Clound() As Integer
-        Check_Clound = 0
+    Public Function Check_Cloud() As Integer
+        Check_Cloud = 0
 
         Try
 
@@ -57,14 +57,14 @@ Module basORCA_API7
                 AndAlso strORCA_HOST <> "ap-proxy.glorca.orcamo.jp" _
                 AndAlso strORCA_HOST <> "weborca.cloud.orcamo.jp") _
                 OrElse strORCA_HOST = "demo-weborca.cloud.orcamo.jp" Then
-                Check_Clound = 1
+                Check_Cloud = 1
             Else
-                Check_Clound = 0
+                Check_Cloud = 0
             End If
 
 
         Catch ex As Exception
-            Check_Clound = 0
+            Check_Cloud = 0
         End Try
 
         Exit Function

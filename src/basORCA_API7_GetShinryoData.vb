@@ -17,8 +17,8 @@ Module basORCA_API7_GetShinryoData
     ''' String.Replace returns a new string, so these templates are never altered and each call
     ''' starts from the same text.
     ''' </summary>
-    Private strShinryon_Base As String = My.Resources.Shinryo_Get_Base
-    Private strShinryon_Base_Dennum As String = My.Resources.Shinryo_Get_Base_Dennum
+    Private strShinryo_Base As String = My.Resources.Shinryo_Get_Base
+    Private strShinryo_Base_Dennum As String = My.Resources.Shinryo_Get_Base_Dennum
     ''' <summary>
     ''' 1 lets codes 141, 142, 148 and 149 count as drug items and as hit days. 0 leaves them out.
     ''' </summary>
@@ -35,7 +35,7 @@ Module basORCA_API7_GetShinryoData
     Public strZaiNumber(100) As String
     Public strZaisyuNumber(100) As String
     Public strZaisyuName(100) As String
-    Public strZaiKaCoode(100) As String
+    Public strZaiKaCode(100) As String
     Public strZaiDoctorCode(100) As String
     Public strZaiHoken(100) As String
     Public strZaiNisuu(100) As String
@@ -111,8 +111,8 @@ Module basORCA_API7_GetShinryoData
         Dim strWCode2 As String = ""
 
         ' Holds up to 31 hit days at indexes 1 to 31. Index 0 is never used.
-        Dim strWName3(31) As String
-        Dim strWple As String = ""
+        Dim strWHitDays(31) As String
+        Dim strWMedicalInfo As String = ""
 
         Try
             intRaiin_Count = 0
@@ -121,7 +121,7 @@ Module basORCA_API7_GetShinryoData
             ' is not found.
             intStartPosition = 1
             For ii = 1 To 31
-                strWName3(ii) = ""
+                strWHitDays(ii) = ""
             Next
 
             intStartPosition = strWWData.IndexOf("<Medical_Information type=", intStartPosition)
@@ -131,16 +131,16 @@ Module basORCA_API7_GetShinryoData
             End If
             ' The slice runs from the opening tag up to, but not including, the closing tag. The
             ' child searches below stay inside this block.
-            strWple = strWWData.Substring(intStartPosition, intEndPosition - intStartPosition)
+            strWMedicalInfo = strWWData.Substring(intStartPosition, intEndPosition - intStartPosition)
 
             intStartPosition = 1
             Do
-                intStartPosition = strWple.IndexOf("<Medical_Information_child type=", intStartPosition)
-                intEndPosition = strWple.IndexOf("</Medical_Information_child>", intStartPosition + 1)
+                intStartPosition = strWMedicalInfo.IndexOf("<Medical_Information_child type=", intStartPosition)
+                intEndPosition = strWMedicalInfo.IndexOf("</Medical_Information_child>", intStartPosition + 1)
                 If intStartPosition = -1 Then
                     Exit Do
                 End If
-                strWJson = strWple.Substring(intStartPosition, intEndPosition - intStartPosition)
+                strWJson = strWMedicalInfo.Substring(intStartPosition, intEndPosition - intStartPosition)
 
                 StrWDay = Get_XML_Key_Value(strWJson, "Medical_Day")
 
@@ -212,7 +212,7 @@ Module basORCA_API7_GetShinryoData
                 Loop
                 If strWHitDay.Length > 0 Then
                     intWCount = intWCount + 1
-                    strWName3(intWCount) = strWHitDay
+                    strWHitDays(intWCount) = strWHitDay
                 End If
                 intStartPosition = intEndPosition
 
@@ -222,9 +222,9 @@ Module basORCA_API7_GetShinryoData
             If intWCount > 0 Then
                 For ii = 1 To intWCount
                     If ii = intWCount Then
-                        strWResult = strWResult & strWName3(ii)
+                        strWResult = strWResult & strWHitDays(ii)
                     Else
-                        strWResult = strWResult & strWName3(ii) & ","
+                        strWResult = strWResult & strWHitDays(ii) & ","
                     End If
                 Next
             Else
@@ -329,7 +329,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             ' Replace is literal and case-sensitive, so each token must match the resource text
             ' exactly, including the upper-case GARROLIO_Department_Code.
@@ -433,7 +433,7 @@ Module basORCA_API7_GetShinryoData
 
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             ' Either "入院" or "1" marks inpatient. Any other value clears the token.
             If strWGainyu = "入院" OrElse strWGainyu = "1" Then
@@ -659,7 +659,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             ' Only the exact text "入院" sets "I". Unlike the Select builder, "1" is not accepted.
             If strWGainyu = "入院" Then
@@ -757,7 +757,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
@@ -858,7 +858,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
@@ -963,7 +963,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
@@ -1069,7 +1069,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base_Dennum
+            strWData = strShinryo_Base_Dennum
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
@@ -1164,7 +1164,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
@@ -1258,7 +1258,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
@@ -1359,7 +1359,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
@@ -1460,7 +1460,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
 
             If strWGainyu = "入院" Then
                 strWData = strWData.Replace("Garrolio_InOut", "I")
@@ -1566,7 +1566,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_For_Month", "1")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
@@ -1657,7 +1657,7 @@ Module basORCA_API7_GetShinryoData
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
 
-            strWData = strShinryon_Base
+            strWData = strShinryo_Base
             strWData = strWData.Replace("Garrolio_InOut", "")
             strWData = strWData.Replace("Garrolio_PTID", strWPTNum)
             strWData = strWData.Replace("Garrolio_Date", strWMonth)
@@ -1871,7 +1871,7 @@ Module basORCA_API7_GetShinryoData
                 strZaiNumber(ii) = ""
                 strZaisyuNumber(ii) = ""
                 strZaisyuName(ii) = ""
-                strZaiKaCoode(ii) = ""
+                strZaiKaCode(ii) = ""
                 strZaiDoctorCode(ii) = ""
                 strZaiHoken(ii) = ""
                 strZaiNisuu(ii) = ""
@@ -1944,7 +1944,7 @@ Module basORCA_API7_GetShinryoData
                             strWYakkyu = ""
                         End If
                         strZaisyuName(intZaiCount) = strWYakkyu
-                        strZaiKaCoode(intZaiCount) = strWDepartCode
+                        strZaiKaCode(intZaiCount) = strWDepartCode
                         strZaiDoctorCode(intZaiCount) = strWDoctorCode
                         strZaiHoken(intZaiCount) = strWHoken
 
@@ -2033,7 +2033,7 @@ Module basORCA_API7_GetShinryoData
                     strZaiNumber(ii) = ""
                     strZaisyuNumber(ii) = ""
                     strZaisyuName(ii) = ""
-                    strZaiKaCoode(ii) = ""
+                    strZaiKaCode(ii) = ""
                     strZaiDoctorCode(ii) = ""
                     strZaiHoken(ii) = ""
                     strZaiNisuu(ii) = ""
@@ -2121,7 +2121,7 @@ Module basORCA_API7_GetShinryoData
                         strZaiNumber(intZaiCount) = intZaiCount.ToString
                         strZaisyuNumber(intZaiCount) = strWKubun
                         strZaisyuName(intZaiCount) = strWYakkyu
-                        strZaiKaCoode(intZaiCount) = strWDepartCode
+                        strZaiKaCode(intZaiCount) = strWDepartCode
                         strZaiDoctorCode(intZaiCount) = strWDoctorCode
                         strZaiHoken(intZaiCount) = strWHoken
                         strZaiNisuu(intZaiCount) = Get_XML_Key_Value(strWEachData, "Medical_Class_Number")
@@ -2215,7 +2215,7 @@ Module basORCA_API7_GetShinryoData
                 strZaiNumber(ii) = ""
                 strZaisyuNumber(ii) = ""
                 strZaisyuName(ii) = ""
-                strZaiKaCoode(ii) = ""
+                strZaiKaCode(ii) = ""
                 strZaiDoctorCode(ii) = ""
                 strZaiHoken(ii) = ""
                 strZaiNisuu(ii) = ""
@@ -2292,7 +2292,7 @@ Module basORCA_API7_GetShinryoData
                             strWYakkyu = ""
                         End If
                         strZaisyuName(intZaiCount) = strWYakkyu
-                        strZaiKaCoode(intZaiCount) = strWDepartCode
+                        strZaiKaCode(intZaiCount) = strWDepartCode
                         strZaiDoctorCode(intZaiCount) = strWDoctorCode
                         strZaiHoken(intZaiCount) = strWHoken
                         strZaiNisuu(intZaiCount) = Get_XML_Key_Value(strWEachData, "Medical_Class_Number")

@@ -21,8 +21,8 @@ Module basORCA_Shinryokoi
     Public intDBSaveCount As Integer = 0
     Public intRaiin_Count As Integer = 0
 
-    Public strKuhun(20) As String
-    Public strKubunDatail(20) As String
+    Public strKubun(20) As String
+    Public strKubunDetail(20) As String
 
     Public strByotoCode(4) As String
     Public strByotoName(4) As String
@@ -36,7 +36,7 @@ Module basORCA_Shinryokoi
                                 ByVal strWJKubun1 As String, ByVal strWJKubun2 As String, ByVal strWJKubun3 As String, _
                                 ByVal strWJKubun4 As String, ByVal strWJKubun5 As String, ByVal strWJKubun6 As String, ByVal strWJKubun7 As String) As Boolean
         Check_Kubun = False
-        Dim strDatail As String = ""
+        Dim strDetail As String = ""
 
         Try
             ' With all seven filters empty, every treatment passes.
@@ -50,47 +50,47 @@ Module basORCA_Shinryokoi
                 Check_Kubun = True
             Else
                 If strWJKubun1.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun1))
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun1))
                     ' The commas on both sides make only whole codes match. For example, "2" does
                     ' not match inside ",21,22,", while "23" matches category 5.
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
                 If strWJKubun2.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun2))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun2))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
 
                 If strWJKubun3.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun3))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun3))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
                 If strWJKubun4.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun4))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun4))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
                 If strWJKubun5.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun5))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun5))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
                 If strWJKubun6.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun6))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun6))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
                 If strWJKubun7.Length > 0 Then
-                    strDatail = strKubunDatail(Get_Kubun(strWJKubun7))
-                    If strDatail.IndexOf("," + strWPTKubun + ",") >= 0 Then
+                    strDetail = strKubunDetail(Get_Kubun(strWJKubun7))
+                    If strDetail.IndexOf("," + strWPTKubun + ",") >= 0 Then
                         Check_Kubun = True
                     End If
                 End If
@@ -112,7 +112,7 @@ Module basORCA_Shinryokoi
         Try
             i = 1 : ret = 0
             Do
-                If strKuhun(i) = strWWWKubun.Substring(0, 2) Then
+                If strKubun(i) = strWWWKubun.Substring(0, 2) Then
                     Get_Kubun = i
                     Exit Do
                 End If
@@ -196,12 +196,12 @@ Module basORCA_Shinryokoi
     Public Function Put_Shinryo_Data(ByVal strWWMonth As String, ByVal intWWPT As Integer, _
                                      ByVal strWKubun1 As String, ByVal strWKubun2 As String, ByVal strWKubun3 As String, _
                                      ByVal strWKubun4 As String, ByVal strWKubun5 As String, ByVal strWKubun6 As String, ByVal strWKubun7 As String) As Integer
-        Dim intCount, intDayCount, intSuryou, intDayNo, ret As Integer
+        Dim intCount, intDayCount, intDay, intDayNo, ret As Integer
         Dim strSQL, strSQL_Value As String
         Dim strStartDay As String = ""
         Dim strSyuNum As String = Nothing
         Dim strDayGT As String = Nothing
-        intCount = 0 : strSQL = "" : strSQL_Value = "" : intDayCount = 0 : intSuryou = 0 : intDayNo = 0
+        intCount = 0 : strSQL = "" : strSQL_Value = "" : intDayCount = 0 : intDay = 0 : intDayNo = 0
         Try
             Dim strWHokatu_Flg As String = ""
             If frmMain.chkHokatu.Checked = True Then
@@ -227,12 +227,12 @@ Module basORCA_Shinryokoi
                         For intDayNo = 1 To intDayCount
                             ' This value is used as the day of month for the row's date and for
                             ' the range check.
-                            intSuryou = Integer.Parse(strShinryoData_Day(intCount, intDayNo))
+                            intDay = Integer.Parse(strShinryoData_Day(intCount, intDayNo))
                             strDayGT = Sql_Number(strShinryoData_DayGT(intCount, intDayNo))
-                            If intKikanStart <= intSuryou AndAlso intSuryou <= intKikanEnd AndAlso strDayGT IsNot Nothing Then
+                            If intKikanStart <= intDay AndAlso intDay <= intKikanEnd AndAlso strDayGT IsNot Nothing Then
                                 ' The month's dashes become slashes, then the two-digit day is
                                 ' appended. For example, day 7 adds "/07".
-                                strStartDay = strWWMonth.Replace("-", "/") & "/" & intSuryou.ToString("00")
+                                strStartDay = strWWMonth.Replace("-", "/") & "/" & intDay.ToString("00")
                                 strSQL_Value = " VALUES ('" & Sql_Text(strNyuin_Ptnum(intWWPT)) & "','" & Sql_Text(strNyuin_PtByoto(intWWPT)) & "','" & Sql_Text(strWWMonth.Replace("-", "/")) & "','" & Sql_Text(strStartDay) & "'," & _
                                             strSyuNum & ",'" & Sql_Text(strShinryoData_Code(intCount)) & "','" & Sql_Text(strShinryoData_Name(intCount)) & _
                                             "',0,'" & Sql_Text(strShinryoData_Unit_Name(intCount)) & "'," & strDayGT & ",1)"
@@ -301,40 +301,40 @@ NextLoop:
     End Function
 
     ''' <summary>
-    ''' This must run before Check_Kubun, which otherwise finds no categories. strKuhun(i) is the
-    ''' two-character selector and strKubunDatail(i) lists the codes it covers, each with a comma on
+    ''' This must run before Check_Kubun, which otherwise finds no categories. strKubun(i) is the
+    ''' two-character selector and strKubunDetail(i) lists the codes it covers, each with a comma on
     ''' both sides.
     ''' </summary>
     Public Function Set_KubunData() As Integer
         Set_KubunData = 0
         Try
-            strKuhun(1) = "11"
-            strKuhun(2) = "12"
-            strKuhun(3) = "13"
-            strKuhun(4) = "14"
-            strKuhun(5) = "20"
-            strKuhun(6) = "30"
-            strKuhun(7) = "40"
-            strKuhun(8) = "50"
-            strKuhun(9) = "54"
-            strKuhun(10) = "60"
-            strKuhun(11) = "70"
-            strKuhun(12) = "80"
-            strKuhun(13) = "90"
+            strKubun(1) = "11"
+            strKubun(2) = "12"
+            strKubun(3) = "13"
+            strKubun(4) = "14"
+            strKubun(5) = "20"
+            strKubun(6) = "30"
+            strKubun(7) = "40"
+            strKubun(8) = "50"
+            strKubun(9) = "54"
+            strKubun(10) = "60"
+            strKubun(11) = "70"
+            strKubun(12) = "80"
+            strKubun(13) = "90"
 
-            strKubunDatail(1) = ",11,"
-            strKubunDatail(2) = ",12,"
-            strKubunDatail(3) = ",13,"
-            strKubunDatail(4) = ",14,"
-            strKubunDatail(5) = ",21,22,23,24,25,26,27,"
-            strKubunDatail(6) = ",31,32,33,"
-            strKubunDatail(7) = ",40,"
-            strKubunDatail(8) = ",50,"
-            strKubunDatail(9) = ",54,"
-            strKubunDatail(10) = ",60,64,"
-            strKubunDatail(11) = ",70,"
-            strKubunDatail(12) = ",80,"
-            strKubunDatail(13) = ",90,"
+            strKubunDetail(1) = ",11,"
+            strKubunDetail(2) = ",12,"
+            strKubunDetail(3) = ",13,"
+            strKubunDetail(4) = ",14,"
+            strKubunDetail(5) = ",21,22,23,24,25,26,27,"
+            strKubunDetail(6) = ",31,32,33,"
+            strKubunDetail(7) = ",40,"
+            strKubunDetail(8) = ",50,"
+            strKubunDetail(9) = ",54,"
+            strKubunDetail(10) = ",60,64,"
+            strKubunDetail(11) = ",70,"
+            strKubunDetail(12) = ",80,"
+            strKubunDetail(13) = ",90,"
         Catch ex As Exception
 
         End Try
