@@ -98,21 +98,21 @@ Public Class frmMain
     End Sub
 
     Private Sub cmdPrint_Click(sender As Object, e As EventArgs) Handles cmdPrint.Click
-        Dim strKubun As New List(Of String)
-        Dim strByoto As New List(Of String)
+        Dim strKubunList As New List(Of String)
+        Dim strByotoList As New List(Of String)
         For Each objComb As WakoComboBox7.WakoComboBox7 In {cmbKubun1, cmbKubun2, cmbKubun3, cmbKubun4, cmbKubun5, cmbKubun6, cmbKubun7}
-            If objComb.Text.Length > 0 Then strKubun.Add(objComb.Text)
+            If objComb.Text.Length > 0 Then strKubunList.Add(objComb.Text)
         Next
         For i As Integer = 1 To 4
-            If strByotoCode(i).Length > 0 Then strByoto.Add(strByotoCode(i) & "-" & strByotoName(i))
+            If strByotoCode(i).Length > 0 Then strByotoList.Add(strByotoCode(i) & "-" & strByotoName(i))
         Next
 
         '帳票の見出し（セル,値）
         objDataGridView = dgvShinryo
         strExcelPrintData(1) = "B2," & txtMonth.Text
         strExcelPrintData(2) = "B3," & intKikanStart.ToString & "日～" & intKikanEnd.ToString & "日"
-        strExcelPrintData(3) = "E2," & If(strKubun.Count = 0, "全区分", String.Join(" ", strKubun))
-        strExcelPrintData(4) = "E3," & If(strByoto.Count = 0, "全病棟", String.Join(" ", strByoto))
+        strExcelPrintData(3) = "E2," & If(strKubunList.Count = 0, "全区分", String.Join(" ", strKubunList))
+        strExcelPrintData(4) = "E3," & If(strByotoList.Count = 0, "全病棟", String.Join(" ", strByotoList))
         intExcelPrintdataCount = 4
         frmIchiranPrint.ShowDialog()
     End Sub
